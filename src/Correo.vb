@@ -16,6 +16,10 @@ Module Correo
     ''' Arguments in order: sender, recipient, subject, text, file, server, user, password, port.
     ''' </summary>
     Sub main(ByVal args() As String)
+        If args.Length = 0 Then
+            Application.Run(New Form1)
+            Exit Sub
+        End If
         ' Indexes 1 to 10 hold arguments, so more than ten raises an error, and missing ones stay
         ' Nothing.
         Dim c(10) As String
