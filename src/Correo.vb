@@ -39,7 +39,8 @@ Module Correo
         ClaveCorreo = c(8)
         Puerto = c(9)
         MensajeCorreo = MensajeCorreo
-        Enviar()
+        ' A mail that was not sent leaves the file in place and ends with exit code 1.
+        If Not Enviar() Then Environment.Exit(1)
         System.Threading.Thread.Sleep(4000)
         Dim Resultado As Boolean = False
         Dim A As New IO.FileInfo(RutaArchivoCorreo)
