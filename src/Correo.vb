@@ -93,21 +93,23 @@ Module Correo
         Finally
             ' Disposing the message releases the attached file so it can be moved afterwards.
             Msj.Dispose()
+            Envio.Dispose()
         End Try
     End Function
     Function ConvertBMP(ByVal BMPFullPath As String, _
     ByVal imgFormat As System.Drawing.Imaging.ImageFormat) As Boolean
         Dim NewName As String
         Try
-            Dim Bmp As New System.Drawing.Bitmap(BMPFullPath)
-            Dim Path As String = System.IO.Path.GetDirectoryName(BMPFullPath)
-            Dim Name As String = System.IO.Path.GetFileNameWithoutExtension( _
-                                           BMPFullPath)
-            ' With Jpeg, "39410.bmp" becomes "39410.Jpeg" in the same folder.
-            Name = Name & "." & imgFormat.ToString
-            NewName = Path & "\" & Name
-            Bmp.Save(NewName, imgFormat)
-            Return True
+            Using Bmp As New System.Drawing.Bitmap(BMPFullPath)
+                Dim Path As String = System.IO.Path.GetDirectoryName(BMPFullPath)
+                Dim Name As String = System.IO.Path.GetFileNameWithoutExtension( _
+                                               BMPFullPath)
+                ' With Jpeg, "39410.bmp" becomes "39410.Jpeg" in the same folder.
+                Name = Name & "." & imgFormat.ToString
+                NewName = Path & "\" & Name
+                Bmp.Save(NewName, imgFormat)
+                Return True
+            End Using
         Catch
             Return False
         End Try
