@@ -13,6 +13,7 @@ Public Class Form1
         Dim Resultado As Boolean
         ' Writes C:\CES\39410.Jpeg beside the source bitmap.
         Resultado = ConvertBMP("C:\CES\39410.bmp", Drawing.Imaging.ImageFormat.Jpeg)
+        If Not Resultado Then MsgBox("No se pudo convertir C:\CES\39410.bmp")
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
