@@ -38,7 +38,6 @@ Module Correo
         UsuarioCorreo = c(7)
         ClaveCorreo = c(8)
         Puerto = c(9)
-        MensajeCorreo = MensajeCorreo
         ' A mail that was not sent leaves the file in place and ends with exit code 1.
         If Not Enviar() Then Environment.Exit(1)
         System.Threading.Thread.Sleep(4000)
